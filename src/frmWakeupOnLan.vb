@@ -499,6 +499,7 @@ Public Class frmWakeupOnLan
     Private Sub objMenuPopUpPING_Click(sender As Object, e As EventArgs) Handles objMenuPopUpPING.Click
 
         Dim intRowIndex As Integer
+        Dim infData As minfWakeUp = Nothing
 
         If objGrid.RowCount = 0 Then
             Exit Sub
@@ -509,6 +510,17 @@ Public Class frmWakeupOnLan
         If intRowIndex = -1 Then
             Exit Sub
         End If
+
+        ' The row is pinged at once, with no countdown, and SetPINGLog marks it in the grid.
+        mlstRow.Clear()
+        infData.intRowNo = intRowIndex
+        infData.strComputerName = objGrid(mCOL_COMPTER_NAME, intRowIndex).Value
+        infData.strIP = objGrid(mCOL_IPADDRESS, intRowIndex).Value
+        infData.strMac = objGrid(mCOL_MACADDRESS, intRowIndex).Value
+        mlstRow.Add(infData)
+        mbolStartOne = False
+
+        Call StartPing(mlstRow)
 
     End Sub
 
