@@ -77,8 +77,8 @@ Public Class frmWakeupOnLan
     ''' <remarks></remarks>
     Private Sub frmWakeupOnLan_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
 
-        ' During an unattended /ALL run, closing the form writes neither the settings file nor the
-        ' list file. Both stay as they were read.
+        ' During a run started with an argument (/ALL or a wrong one), closing the form writes
+        ' neither the settings file nor the list file. Both stay as they were read.
         If mbolAutoRun = True Then
             Return
         End If
@@ -155,6 +155,8 @@ Public Class frmWakeupOnLan
         Call Application.DoEvents()
         Call basCommNet4.pSleepDoEvents(500)
 
+        mbolAutoRun = True
+
         ' Only the first argument is checked, and it must match "/ALL" exactly, in upper case.
         ' With "/ALL", any further arguments are ignored. Anything else falls through to the
         ' invalid-argument log and the form closes.
@@ -162,8 +164,6 @@ Public Class frmWakeupOnLan
             '-----------------------------------
             '   一括実行
             '-------------
-            mbolAutoRun = True
-
             'ファイルから取得
             Call GetSaveIpMacList(basComm.eGetSave.eGet)
 
