@@ -37,18 +37,9 @@ Public Class JobTests
     Public Sub Add_AddsRefusesSameIpAndReplacesSameNameWhenAsked()
         mForm = StartForm(LIST_TWO)
         Using objDialogs As New Dialogs(DialogResult.OK, DialogResult.Yes)
-            mForm.TxtCompNm.Text = "pcc"
-            mForm.TxtIp.Text = "127.0.0.3"
-            mForm.TxtMAC.Text = "00163e000003"
-            mForm.CmdAdd.PerformClick()
-
-            mForm.TxtCompNm.Text = "pcd"
-            mForm.CmdAdd.PerformClick()
-
-            mForm.TxtCompNm.Text = "PCA"
-            mForm.TxtIp.Text = "127.0.0.9"
-            mForm.TxtMAC.Text = "00163E000009"
-            mForm.CmdAdd.PerformClick()
+            SetFields(mForm, "pcc", "127.0.0.3", "00163e000003", mForm.CmdAdd)
+            SetFields(mForm, "pcd", "127.0.0.3", "00163e000004", mForm.CmdAdd)
+            SetFields(mForm, "PCA", "127.0.0.9", "00163E000009", mForm.CmdAdd)
 
             Assert.Equal({"IPアドレスが登録済みです.", "同じコンピュータ名がありました." & vbCrLf & "置き換えしますか"}, objDialogs.Messages)
         End Using
@@ -59,9 +50,7 @@ Public Class JobTests
     Public Sub WakeOne_SendsRetryPlusOnePacketsRegistersAndReportsPing()
         mForm = StartForm("")
         Using objPackets As New PacketListener, objDialogs As New Dialogs
-            mForm.TxtCompNm.Text = "pca"
-            mForm.TxtIp.Text = "127.0.0.1"
-            mForm.TxtMAC.Text = "00163E1A2B3C"
+            SetFields(mForm, "pca", "127.0.0.1", "00163E1A2B3C")
             mForm.ChkPING.Checked = True
             mForm.TxtSecond.Text = "1"
             mForm.CmdWakeup.PerformClick()
@@ -140,9 +129,7 @@ Public Class JobTests
     Public Sub Close_WritesSettingsPositionAndListThatTheNextStartReads()
         File.Delete(Path.Combine(basFile.pGetPath2GalratecAppSettingExeRoute(), "frmWakeupOnLan_frm.ini"))
         mForm = StartForm(LIST_TWO)
-        mForm.TxtCompNm.Text = "PCQ"
-        mForm.TxtIp.Text = "127.0.0.7"
-        mForm.TxtMAC.Text = "00163E000007"
+        SetFields(mForm, "PCQ", "127.0.0.7", "00163E000007")
         mForm.ChkPING.Checked = True
         mForm.TxtSecond.Text = "4"
         mForm.Left = 33
@@ -240,7 +227,9 @@ Public Class ExeRun
             .WorkingDirectory = Folder, .UseShellExecute = False}
         objInfo.EnvironmentVariables("HOME") = Home
         Using objProcess As Process = Process.Start(objInfo)
-            Assert.True(objProcess.WaitForExit(60000))
+            Dim bolExited As Boolean = objProcess.WaitForExit(30000)
+            If Not bolExited Then objProcess.Kill()
+            Assert.True(bolExited)
             Return objProcess.ExitCode
         End Using
     End Function

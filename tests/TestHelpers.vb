@@ -40,6 +40,14 @@ Module TestHelpers
         Return objForm
     End Function
 
+    ''' <summary>Fills the form's fields, then clicks the button where one is given.</summary>
+    Public Sub SetFields(objForm As frmWakeupOnLan, strName As String, strIp As String, strMac As String, Optional objClick As Button = Nothing)
+        objForm.TxtCompNm.Text = strName
+        objForm.TxtIp.Text = strIp
+        objForm.TxtMAC.Text = strMac
+        If objClick IsNot Nothing Then objClick.PerformClick()
+    End Sub
+
     Public Sub Pump(intMs As Integer)
         Dim dteEnd As DateTime = Now.AddMilliseconds(intMs)
         Do
