@@ -13,23 +13,19 @@ Module TestHelpers
         Return Path.Combine(basFile.pGetAppPath(), "IpMacList.txt")
     End Function
 
-    Public Function SettingFile() As String
-        Return Path.Combine(basFile.pGetPath2GalratecAppSettingExeRoute(), "solriVik_frmWakeupOnLan.ini")
-    End Function
+    ''' <summary>
+    ''' Writes IpMacList.txt beside the exe and the form's settings file (or removes it), then
+    ''' shows the form as a plain start does.
+    ''' </summary>
+    Public Function StartForm(strList As String, Optional strSetting As String = Nothing) As frmWakeupOnLan
+        Dim strSettingFile As String = Path.Combine(basFile.pGetPath2GalratecAppSettingExeRoute(), "solriVik_frmWakeupOnLan.ini")
 
-    ''' <summary>Writes IpMacList.txt beside the exe and the form's settings file, or removes it.</summary>
-    Public Sub WriteFiles(strList As String, Optional strSetting As String = Nothing)
         File.WriteAllText(ListFile(), strList, SJIS)
         If strSetting Is Nothing Then
-            File.Delete(SettingFile())
+            File.Delete(strSettingFile)
         Else
-            File.WriteAllText(SettingFile(), strSetting, SJIS)
+            File.WriteAllText(strSettingFile, strSetting, SJIS)
         End If
-    End Sub
-
-    ''' <summary>Writes the files, then shows the form as a plain start does.</summary>
-    Public Function StartForm(strList As String, Optional strSetting As String = Nothing) As frmWakeupOnLan
-        WriteFiles(strList, strSetting)
         Return ShowForm()
     End Function
 
