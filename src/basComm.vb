@@ -488,7 +488,7 @@ Module basComm
         strBuild.Append(Trim(strIn))
         intCnt2 = intLen - pLenByte(strIn)
         If intCnt2 > 0 Then
-            For intCnt = 0 To intCnt2
+            For intCnt = 1 To intCnt2
                 strBuild.Append(" ")
             Next intCnt
         End If
@@ -877,7 +877,7 @@ Module basComm
 
                     outMoji = outMoji & Mid(inMoji, startC, place - startC) & afterMoji
 
-                    If InStr(place + beforeMojiLength + 1, inMoji, beforeMoji) Then
+                    If InStr(place + beforeMojiLength, inMoji, beforeMoji) Then
                         startC = place + beforeMojiLength
                         Continue Do
                     End If
@@ -1203,9 +1203,9 @@ Module basComm
                 mClient.Credentials = New NetworkCredential(infM.SMTPUser, infM.SMTPPass)
             End If
             If infM.intTimeOut <> 0 Then
-                ' SmtpClient.Timeout counts milliseconds, and the value is passed on unchanged. 0
-                ' keeps the client default of 100 seconds.
-                mClient.Timeout = infM.intTimeOut
+                ' intTimeOut is in seconds and SmtpClient.Timeout counts milliseconds. 0 keeps the
+                ' client default of 100 seconds.
+                mClient.Timeout = infM.intTimeOut * 1000
             End If
 
             mClient.EnableSsl = infM.bolSMTPSSL
@@ -1229,6 +1229,8 @@ Module basComm
             If Not IsNothing(ex.InnerException) Then
                 infM.ErrMsg = infM.ErrMsg & vbCrLf & ex.InnerException.Message
             End If
+        Finally
+            mClient.Dispose()
         End Try
 
         Return status
@@ -1621,7 +1623,7 @@ Module basComm
 
 #Region "日付変換"
 
-    Public Function pIn2Date(varIn As Object, Optional ByVal strFormat As String = "yyyy/mm/dd") As String
+    Public Function pIn2Date(varIn As Object, Optional ByVal strFormat As String = "yyyy/MM/dd") As String
 
         Dim strRet As String
 
@@ -1846,6 +1848,7 @@ Module basComm
             ' The format is DD-HH:MM and seconds are dropped. For example, 93,784 seconds (1 day 2
             ' h 3 min 4 s) gives "01-02:03".
             strRet = Format(ts.Days, "00") & "-" & Format(ts.Hours, "00") & ":" & Format(ts.Minutes, "00")
+            objTime.Dispose()
 
         Catch ex As Exception
 
@@ -2671,7 +2674,7 @@ Module basComm
                 pDoevents()
 
                 '最後に$trimしています。valueのバッファ長を255としたため、それ以下となった場合のヌル文字対策です。
-                System.Diagnostics.Process.Start(sb.ToString.Trim(), strFile)
+                System.Diagnostics.Process.Start(sb.ToString.Trim(), """" & strFile & """")
             End If
 
 
@@ -2813,6 +2816,7 @@ Module basComm
 
         Catch ex As Exception
             rExitCode = -1
+            If objProcess IsNot Nothing Then objProcess.Dispose()
             Return eRetCode.failed
         End Try
 
@@ -2891,9 +2895,9 @@ Module basComm
         Dim intMJCOUNTE As Integer = 0
         Dim intMJCOUNTU As Integer = 0
 
-        ' The scan runs over the UTF-16LE bytes of the .NET string, which is two bytes per
-        ' character for most text.
-        Dim u16 As Byte() = System.Text.Encoding.Unicode.GetBytes(strCheck)
+        ' The scan runs over the bytes of the text in Shift-JIS, the encoding of this program's
+        ' files.
+        Dim u16 As Byte() = System.Text.Encoding.GetEncoding("Shift-JIS").GetBytes(strCheck)
         Dim length As Integer = u16.Length
         Dim b1 As Byte
         Dim b2 As Byte
@@ -2910,8 +2914,7 @@ Module basComm
             If b1 <= &H6 OrElse b1 = &H7F OrElse b1 = &HFF Then
                 _containsStrangeBinary = True
 
-                ' A zero byte followed by a byte up to &H7F returns Unicode at once. "AB" is 41 00
-                ' 42 00, so Unicode is returned at its second byte.
+                ' A zero byte followed by a byte up to &H7F returns Unicode at once.
                 If b1 = 0 AndAlso i < length - 1 AndAlso u16(i + 1) <= &H7F Then
                     Return Text.Encoding.Unicode
                 End If
@@ -3395,6 +3398,8 @@ Module basComm
 
         Catch ex As Exception
             'エラーになった時の処理
+        Finally
+            lcUDP.Close()
         End Try
 
         ' On any failure the start value comes back unchanged, so callers must treat that value as

@@ -169,6 +169,8 @@ Module basCommForm
 			stW.Close()
 		Catch ex As Exception
 
+		Finally
+			If stW IsNot Nothing Then stW.Close()
 		End Try
 	End Sub
 
@@ -280,7 +282,7 @@ Module basCommForm
 		End If
 
 		For lngCou = 0 To objCmb.Items.Count - 1
-			If strval2 = UCase(objCmb.Items(lngCou)) Then
+			If strval2 = If(bolUpper, UCase(objCmb.Items(lngCou)), objCmb.Items(lngCou).ToString) Then
 				'------ Check End --------
 				bolCheck = True
 				Exit For
@@ -681,6 +683,8 @@ NextProcess:
 			objLst.Items.Clear()
 		Catch ex As Exception
 
+		Finally
+			If stW IsNot Nothing Then stW.Close()
 		End Try
 		' The path is returned even when writing failed.
 		pLogListBoxPutToFile = strPathFile
@@ -703,8 +707,8 @@ NextProcess:
 				ElseIf vControl.GetType().Name.ToLower = "panel" Then
 					'***** Panel ******
 					If bolPanelBt Then
-						' Children are walked two panel levels deep. A GoTo ForNext skips only the
-						' rest of the checks for that one child.
+						' Children are walked two panel levels deep. A GoTo ForNext, or a Continue For
+						' in the inner panel, skips only the rest of the checks for that one child.
 						For Each hControl In vControl.Controls
 							If hControl.GetType().Name.ToLower = "button" Then
 								If bolTagCheck And pIn2String(hControl.Tag, False, "", False) <> "" Then
@@ -724,14 +728,14 @@ NextProcess:
 								For Each fControl In hControl.Controls
 									If fControl.GetType().Name.ToLower = "button" Then
 										If bolTagCheck And pIn2String(fControl.Tag, False, "", False) <> "" Then
-											GoTo ForNext
+											Continue For
 										Else
 											fControl.Enabled = bolOn
 										End If
 									End If
 									If fControl.GetType().Name.ToLower = "checkbox" Then
 										If bolTagCheck And pIn2String(fControl.Tag, False, "", False) <> "" Then
-											GoTo ForNext
+											Continue For
 										Else
 											fControl.Enabled = bolOn
 										End If
@@ -939,7 +943,7 @@ ForNext:
 				If System.IO.File.Exists(strFile) Then
 					System.IO.File.Delete(strFile)
 					If System.IO.File.Exists(strFile) Then
-						Return eRetCode.ok 'SAVE Error
+						Return eRetCode.failed 'SAVE Error
 					End If
 				End If
 
@@ -959,6 +963,8 @@ ForNext:
 							strError = exMis.Message
 						Catch ex As Exception
 							strError = ex.Message
+						Finally
+							.Close()
 						End Try
 
 					End With
@@ -981,6 +987,7 @@ ForNext:
 	Public Function pGetSaveLstBox2File(bolGetSave As eGetSave, objListBox As ListBox, strFile As String) As eRetCode
 		Dim strRead As String = ""
 		Dim lngCou As Integer = 0
+		Dim lngRet As eRetCode = eRetCode.ok
 
 		If bolGetSave = eGetSave.eGet Then
 			objListBox.Items.Clear()
@@ -998,7 +1005,9 @@ ForNext:
 						Loop Until strRead Is Nothing
 						.Close()
 					Catch ex As Exception
-
+						lngRet = eRetCode.failed
+					Finally
+						.Close()
 					End Try
 				End With
 			End If
@@ -1023,11 +1032,13 @@ ForNext:
 					Next
 					.Close()
 				Catch ex As Exception
-
+					lngRet = eRetCode.failed
+				Finally
+					.Close()
 				End Try
 			End With
 		End If
-		Return eRetCode.ok
+		Return lngRet
 	End Function
 
 	Public Function pChkRegKey2AutoStart() As eRetCode
@@ -1118,12 +1129,13 @@ ForNext:
 
 		Dim lngWork As Long = 0
 		lngWork = GetCursorPos(pnPOINTAPI)
-		' Pixels are scaled by 15 here and divided by 15 at the end, so mlngX and mlngY finish in
-		' the same pixel units GetCursorPos returns. Both are clamped at 0.
+		' Pixels are scaled by 15 here, like the screen sizes they are compared with, and divided
+		' by 15 at the end, so mlngX and mlngY finish in the same pixel units GetCursorPos
+		' returns. Both are clamped at 0.
 		curlngX = pnPOINTAPI.x * 15
 		curlngY = pnPOINTAPI.y * 15
-		If curlngX > Screen.PrimaryScreen.Bounds.Width / 2 Then
-			If curlngX + 3735 / 2 > Screen.PrimaryScreen.Bounds.Width Then
+		If curlngX > Screen.PrimaryScreen.Bounds.Width * 15 / 2 Then
+			If curlngX + 3735 / 2 > Screen.PrimaryScreen.Bounds.Width * 15 Then
 				mlngX = curlngX - 3735
 			Else
 				mlngX = curlngX - 3735 / 2
@@ -1133,8 +1145,8 @@ ForNext:
 		End If
 		If mlngX < 0 Then mlngX = 0
 
-		If curlngY > Screen.PrimaryScreen.Bounds.Height / 2 Then
-			If curlngY + 2751 / 2 > Screen.PrimaryScreen.Bounds.Height Then
+		If curlngY > Screen.PrimaryScreen.Bounds.Height * 15 / 2 Then
+			If curlngY + 2751 / 2 > Screen.PrimaryScreen.Bounds.Height * 15 Then
 				mlngY = curlngY - 1768.5
 			Else
 				mlngY = curlngY - 2751 / 2

@@ -1,6 +1,6 @@
 Imports System.Net.NetworkInformation
 Public Class clsPing
-    Public pIntTheradCount As Integer = 0
+    Public Shared pIntTheradCount As Integer = 0
     Public pIntAllCount As Integer = 0
 
     Public pComputerName As String = ""
@@ -85,11 +85,14 @@ Public Class clsPing
             ' Any status other than Success, such as a timeout, counts as a failure.
             If reply.Status = IPStatus.Success Then
                 blnRtn = True
+                rMsg = ""
             Else
                 rMsg = "PingError:通信エラーがありました."
             End If
         Catch ex As Exception
             rMsg = "PingError:" & ex.Message() & "のエラーがありました."
+        Finally
+            ping.Dispose()
         End Try
 
         Return blnRtn

@@ -707,6 +707,7 @@ Public Class frmWakeupOnLan
 
 
         Next
+        objG.Dispose()
 
         Call basCommForm.pControlRedrawOn(Me.objGrid)
         Call basCommForm.pShowMessageLabel(Me, lblMessage, False, "準備中です...", 3)
@@ -1320,7 +1321,7 @@ Public Class frmWakeupOnLan
                     ' Holds back new threads while more than intThreadMax (50) are counted. It
                     ' polls every 20 ms and refreshes the status text every 10 polls, about every
                     ' 200 ms.
-                    While objPing.pIntTheradCount > intThreadMax
+                    While clsPing.pIntTheradCount > intThreadMax
                         intSleepCount = intSleepCount + 1
                         Call System.Threading.Thread.Sleep(20)
 
@@ -1331,9 +1332,9 @@ Public Class frmWakeupOnLan
 
                     End While
 
-                    ' Every thread runs pPing on the one objPing instance. pIpAddress, pintRow and
-                    ' pComputerName are reassigned on each pass. The 50 ms pause at the end of the
-                    ' pass comes between one thread's Start and the next reassignment.
+                    ' Each thread runs pPing on its own clsPing instance, so the next pass cannot
+                    ' change the row it pings. The thread count is shared by all instances.
+                    objPing = New clsPing
                     objTh = New System.Threading.Thread(AddressOf objPing.pPing)
                     objPing.pIpAddress = infRow.strIP
                     objPing.pintRow = infRow.intRowNo
@@ -1358,7 +1359,7 @@ Public Class frmWakeupOnLan
                     lblMessageStatus.Text = ""
                     objProgressBar.Value = 0
                     Call Application.DoEvents()
-                    Do While objPing.pIntTheradCount <> 0
+                    Do While clsPing.pIntTheradCount <> 0
                         System.Threading.Thread.Sleep(100)
                         intTC += 1
 
@@ -1368,7 +1369,7 @@ Public Class frmWakeupOnLan
                             ' label shows (300 - 100) / 10 = 20 seconds left. The label refreshes
                             ' every 10 passes, about once a second.
                             intSec = (intTCS - intTC) / 10
-                            lblMessage.Text = strMsgW & " 実行中" & "( " & objPing.pIntTheradCount.ToString & " ) - " & "あと " & intSec.ToString & " 秒待機"
+                            lblMessage.Text = strMsgW & " 実行中" & "( " & clsPing.pIntTheradCount.ToString & " ) - " & "あと " & intSec.ToString & " 秒待機"
                             Call Application.DoEvents()
                         End If
 
