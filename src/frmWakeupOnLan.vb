@@ -52,7 +52,7 @@ Public Class frmWakeupOnLan
     ''' These indexes address both the grid columns and the fields of IpMacList.txt. Changing one
     ''' requires changing the other.
     ''' </summary>
-    Private Const mCOL_COMPTER_NAME As Integer = 0
+    Private Const mCOL_COMPUTER_NAME As Integer = 0
     Private Const mCOL_IPADDRESS As Integer = 1
     Private Const mCOL_MACADDRESS As Integer = 2
     Private Const mCOL_PING_STATUS As Integer = 3
@@ -128,7 +128,7 @@ Public Class frmWakeupOnLan
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub frmWakeupOnLan_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
-        Dim strComand() As String = Nothing
+        Dim strCommand() As String = Nothing
         Dim intCount As Integer = 0
         Dim strPath As String = GetLogFileNm()
 
@@ -138,11 +138,11 @@ Public Class frmWakeupOnLan
         End If
         mbolShown = True
 
-        strComand = Environment.GetCommandLineArgs
+        strCommand = Environment.GetCommandLineArgs
 
         ' GetCommandLineArgs puts the executable path at index 0, so a length of 1 means no
         ' arguments were given.
-        If strComand.Length = 1 Then
+        If strCommand.Length = 1 Then
             '-----------------------------------
             '   画面表示で実行
             '-------------
@@ -160,7 +160,7 @@ Public Class frmWakeupOnLan
         ' Only the first argument is checked, and it must match "/ALL" exactly, in upper case.
         ' With "/ALL", any further arguments are ignored. Anything else falls through to the
         ' invalid-argument log and the form closes.
-        If strComand(1) = "/ALL" Then
+        If strCommand(1) = "/ALL" Then
             '-----------------------------------
             '   一括実行
             '-------------
@@ -204,8 +204,8 @@ Public Class frmWakeupOnLan
 
             objWriter.WriteLine("Error       :引数が不正")
 
-            For intCount = 1 To (strComand.Length - 1)
-                objWriter.WriteLine("引数        :" & strComand(intCount))
+            For intCount = 1 To (strCommand.Length - 1)
+                objWriter.WriteLine("引数        :" & strCommand(intCount))
             Next
             objWriter.WriteLine("")
 
@@ -227,7 +227,7 @@ Public Class frmWakeupOnLan
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub frmPhotoView_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub frmWakeupOnLan_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
 
         If e.KeyCode = Keys.Enter Then
             ' Shift+Enter moves focus backwards. Any other Enter, including Ctrl+Enter, moves
@@ -451,7 +451,7 @@ Public Class frmWakeupOnLan
         intRowIndex = objGrid.CurrentCell.RowIndex
         If intRowIndex = -1 Then Exit Sub
 
-        Me.TxtCompNm.Text = objGrid(mCOL_COMPTER_NAME, intRowIndex).Value.ToString.Trim
+        Me.TxtCompNm.Text = objGrid(mCOL_COMPUTER_NAME, intRowIndex).Value.ToString.Trim
         Me.TxtIp.Text = objGrid(mCOL_IPADDRESS, intRowIndex).Value.ToString.Trim
         Me.TxtMAC.Text = objGrid(mCOL_MACADDRESS, intRowIndex).Value.ToString.Trim
 
@@ -476,7 +476,7 @@ Public Class frmWakeupOnLan
 
                 Try
 
-                    strMsg = objGrid(mCOL_COMPTER_NAME, intRowIndex).Value.trim & "を削除します."
+                    strMsg = objGrid(mCOL_COMPUTER_NAME, intRowIndex).Value.trim & "を削除します."
                     If MessageBox.Show(Me, strMsg, "確認", MessageBoxButtons.YesNo, MessageBoxIcon.Question) <> DialogResult.No Then
                         objGrid.Rows.RemoveAt(intRowIndex)
                     End If
@@ -514,7 +514,7 @@ Public Class frmWakeupOnLan
         ' The row is pinged at once, with no countdown, and SetPINGLog marks it in the grid.
         mlstRow.Clear()
         infData.intRowNo = intRowIndex
-        infData.strComputerName = objGrid(mCOL_COMPTER_NAME, intRowIndex).Value
+        infData.strComputerName = objGrid(mCOL_COMPUTER_NAME, intRowIndex).Value
         infData.strIP = objGrid(mCOL_IPADDRESS, intRowIndex).Value
         infData.strMac = objGrid(mCOL_MACADDRESS, intRowIndex).Value
         mlstRow.Add(infData)
@@ -538,7 +538,7 @@ Public Class frmWakeupOnLan
 
         intRowIndex = e.RowIndex
 
-        Me.TxtCompNm.Text = objGrid(mCOL_COMPTER_NAME, intRowIndex).Value
+        Me.TxtCompNm.Text = objGrid(mCOL_COMPUTER_NAME, intRowIndex).Value
         Me.TxtIp.Text = objGrid(mCOL_IPADDRESS, intRowIndex).Value
         Me.TxtMAC.Text = objGrid(mCOL_MACADDRESS, intRowIndex).Value
 
@@ -670,7 +670,7 @@ Public Class frmWakeupOnLan
         objGrid.SelectionMode = DataGridViewSelectionMode.FullRowSelect
 
         '列名称の設定と追加
-        objGrid.Columns.Add("COL_" & mCOL_COMPTER_NAME.ToString, "コンピュータ名")
+        objGrid.Columns.Add("COL_" & mCOL_COMPUTER_NAME.ToString, "コンピュータ名")
         objGrid.Columns.Add("COL_" & mCOL_IPADDRESS.ToString, "IPアドレス")
         objGrid.Columns.Add("COL_" & mCOL_MACADDRESS.ToString, "MACアドレス")
         objGrid.Columns.Add("COL_" & mCOL_PING_STATUS.ToString, "PING" & vbCrLf & "状態")
@@ -691,7 +691,7 @@ Public Class frmWakeupOnLan
             intCount = objCol.Index
 
             Select Case intCount
-                Case mCOL_COMPTER_NAME
+                Case mCOL_COMPUTER_NAME
                     objCol.Width = objG.MeasureString(strWk, Me.Font).Width * 2
                     objGrid.Columns(objCol.Index).CellTemplate.Style.Alignment = DataGridViewContentAlignment.MiddleLeft
                 Case mCOL_IPADDRESS
@@ -928,7 +928,7 @@ Public Class frmWakeupOnLan
                         Me.objGrid.Rows.Add("ROW_" & Format(intMax, mFORMAT_NUM5))
                         ' The column constants double as field indexes into the tab-split line.
                         ' The file's field order must therefore stay name, IP, MAC.
-                        Me.objGrid.Item(mCOL_COMPTER_NAME, intMax - 1).Value = strDatas(mCOL_COMPTER_NAME).ToUpper.Trim
+                        Me.objGrid.Item(mCOL_COMPUTER_NAME, intMax - 1).Value = strDatas(mCOL_COMPUTER_NAME).ToUpper.Trim
                         Me.objGrid.Item(mCOL_IPADDRESS, intMax - 1).Value = strDatas(mCOL_IPADDRESS).ToUpper.Trim
                         Me.objGrid.Item(mCOL_MACADDRESS, intMax - 1).Value = strDatas(mCOL_MACADDRESS).ToUpper.Trim
 
@@ -990,7 +990,7 @@ Public Class frmWakeupOnLan
 
                 For intCount = 0 To objGrid.RowCount - 1
 
-                    strBuffer = (objGrid.Item(mCOL_COMPTER_NAME, intCount).Value.trim & vbTab &
+                    strBuffer = (objGrid.Item(mCOL_COMPUTER_NAME, intCount).Value.trim & vbTab &
                                 objGrid.Item(mCOL_IPADDRESS, intCount).Value & vbTab &
                                 objGrid.Item(mCOL_MACADDRESS, intCount).Value)
 
@@ -1043,8 +1043,8 @@ Public Class frmWakeupOnLan
 
         Dim strKey = strCompNm & vbTab & strSendIP & vbTab & strSendMac
 
-        Dim bolMac As Boolean = False
-        Dim bolIp As Boolean = False
+        Dim bolAddress As Boolean = False
+        Dim bolName As Boolean = False
 
         Dim intCount As Integer = 0
 
@@ -1079,41 +1079,41 @@ Public Class frmWakeupOnLan
         If objGrid.RowCount <> 0 Then
             For intCount = 0 To (objGrid.RowCount - 1)
                 With Me.objGrid
-                    ' The first row matching anything ends the search. A name match (bolIp) leads
+                    ' The first row matching anything ends the search. A name match (bolName) leads
                     ' to an offer to replace that row's IP and MAC. An IP or MAC match on another
-                    ' row (bolMac) is refused with a message. The name is checked first within
+                    ' row (bolAddress) is refused with a message. The name is checked first within
                     ' each row.
-                    If (basComm.pIn2String(.Item(mCOL_COMPTER_NAME, intCount).Value, False, "", False).ToUpper = strCompNm) Then
-                        bolIp = True
+                    If (basComm.pIn2String(.Item(mCOL_COMPUTER_NAME, intCount).Value, False, "", False).ToUpper = strCompNm) Then
+                        bolName = True
                         strMsg = "コンピュータ名が登録済みです."
                         Me.TxtCompNm.Focus()
                         intEnter = intCount
                     ElseIf (basComm.pIn2String(.Item(mCOL_IPADDRESS, intCount).Value, False, "", False).ToUpper = strSendIP) Then
-                        bolMac = True
+                        bolAddress = True
                         strMsg = "IPアドレスが登録済みです."
                         Me.TxtIp.Focus()
                     ElseIf (basComm.pIn2String(.Item(mCOL_MACADDRESS, intCount).Value, False, "", False).ToUpper = strSendMac) Then
-                        bolMac = True
+                        bolAddress = True
                         strMsg = "MACアドレスが登録済みです."
                         Me.TxtMAC.Focus()
                     End If
 
                 End With
 
-                If (bolIp Or bolMac) Then
+                If (bolName Or bolAddress) Then
                     Exit For
                 End If
 
             Next
         End If
 
-        If bolMac = True Then
+        If bolAddress = True Then
 
             If bolMsgPut = True Then
                 Call MessageBox.Show(Me, strMsg, "確認", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
 
-        ElseIf bolIp = True Then
+        ElseIf bolName = True Then
 
             If bolMsgPut = True Then
                 strMsg = "同じコンピュータ名がありました."
@@ -1140,7 +1140,7 @@ Public Class frmWakeupOnLan
                 Me.objGrid.Rows.Add("ROW_" & Format(objGrid.RowCount, mFORMAT_NUM5))
 
                 intEnter = objGrid.RowCount - 1
-                Me.objGrid.Item(mCOL_COMPTER_NAME, intEnter).Value = strCompNm
+                Me.objGrid.Item(mCOL_COMPUTER_NAME, intEnter).Value = strCompNm
                 Me.objGrid.Item(mCOL_IPADDRESS, intEnter).Value = strSendIP
                 Me.objGrid.Item(mCOL_MACADDRESS, intEnter).Value = strSendMac
 
@@ -1167,7 +1167,7 @@ Public Class frmWakeupOnLan
         Dim intW As Integer = 0
         Dim intR As Integer = 0
 
-        Dim intNumo As Integer = basComm.pIn2Number(TxtNum.Text)
+        Dim intNum As Integer = basComm.pIn2Number(TxtNum.Text)
         Dim infData As minfWakeUp = Nothing
 
         Dim bolCheckPing As Boolean = ChkPING.Checked
@@ -1175,11 +1175,11 @@ Public Class frmWakeupOnLan
         mintAutoRunCount = 0
         mbolStartOne = False
 
-        If intNumo = 0 Then
-            intNumo = 5
+        If intNum = 0 Then
+            intNum = 5
         End If
-        If intNumo > 9 Then
-            intNumo = 9
+        If intNum > 9 Then
+            intNum = 9
         End If
 
         '------------------------------------
@@ -1217,11 +1217,11 @@ Public Class frmWakeupOnLan
 
             objProgressBar.Value = intR + 1
 
-            ' Each row gets intNumo + 1 packets 500 ms apart. With 3 retries and 20 rows that is
+            ' Each row gets intNum + 1 packets 500 ms apart. With 3 retries and 20 rows that is
             ' 80 packets in about 40 seconds.
-            For intW = 0 To intNumo
+            For intW = 0 To intNum
                 mintAutoRunCount += 1
-                objGrid.Item(mCOL_COMPTER_NAME, intR).Selected = True
+                objGrid.Item(mCOL_COMPUTER_NAME, intR).Selected = True
                 Call basWakeupOnLan.pWakeUp(objGrid.Item(mCOL_MACADDRESS, intR).Value, "255.255.255.255", 9, 128)
                 lblMessageStatus.Text = basComm.pIn2String(objGrid.Item(0, intR).Value, False, "", False)
                 Call Application.DoEvents()
@@ -1233,7 +1233,7 @@ Public Class frmWakeupOnLan
                 ' to that index, so the rows must keep their order until the ping results are
                 ' read.
                 infData.intRowNo = intR
-                infData.strComputerName = objGrid.Item(mCOL_COMPTER_NAME, intR).Value
+                infData.strComputerName = objGrid.Item(mCOL_COMPUTER_NAME, intR).Value
                 infData.strIP = objGrid.Item(mCOL_IPADDRESS, intR).Value
                 infData.strMac = objGrid.Item(mCOL_MACADDRESS, intR).Value
                 mlstRow.Add(infData)
@@ -1423,7 +1423,7 @@ Public Class frmWakeupOnLan
         Dim bolWk As Boolean = False
         Dim bolStatus As Boolean = False
         Dim intRow As Integer = 0
-        Dim bolComlumnOK As Boolean = False
+        Dim bolColumnOK As Boolean = False
 
         Try
             Call Threading.Thread.Sleep(100)
@@ -1443,7 +1443,7 @@ Public Class frmWakeupOnLan
 
 
                 For intCount = 0 To strFile.Length - 1
-                    bolComlumnOK = False
+                    bolColumnOK = False
                     objProgressBar.Value = intCount
                     If intCount Mod 10 = 0 Then
                         Call Application.DoEvents()
@@ -1482,10 +1482,10 @@ Public Class frmWakeupOnLan
                         Select Case strKey
                             ' VB Case blocks do not fall through, so the computer-name key does
                             ' nothing. Only the IP key marks the file as usable through
-                            ' bolComlumnOK.
+                            ' bolColumnOK.
                             Case basWakeupOnLan.pKEY_COMPUTERNAME
                             Case basWakeupOnLan.pKEY_IPADDRESS
-                                bolComlumnOK = True
+                                bolColumnOK = True
 
                             Case basWakeupOnLan.pKEY_STATUS
                                 bolStatusOK = bolDeviceOK
@@ -1505,7 +1505,7 @@ Public Class frmWakeupOnLan
                     obj.Close()
 
 
-                    If bolComlumnOK = True Then
+                    If bolColumnOK = True Then
                         ' mbolStartOne True means a single WakeUp send. Each result is then shown
                         ' in a message box instead of being marked in column 3.
                         If mbolStartOne = False Then
