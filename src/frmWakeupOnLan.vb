@@ -232,9 +232,7 @@ Public Class frmWakeupOnLan
         If e.KeyCode = Keys.Enter Then
             ' Shift+Enter moves focus backwards. Any other Enter, including Ctrl+Enter, moves
             ' forwards.
-            Dim f As Boolean = (e.Modifiers <> Keys.Shift)
-
-            Me.SelectNextControl(Me.ActiveControl, f, True, True, True)
+            Me.SelectNextControl(Me.ActiveControl, e.Modifiers <> Keys.Shift, True, True, True)
             e.Handled = True
         End If
 
@@ -731,7 +729,6 @@ Public Class frmWakeupOnLan
         Dim strKey As String
         Dim strValue As String
 
-        Dim strWk As String = ""
         Dim bolWk As Boolean = False
 
         Dim objFileWk As System.IO.StreamWriter
@@ -769,10 +766,9 @@ Public Class frmWakeupOnLan
 
                         '---- Value
                         strValue = Mid(strBuffer, intStart + 1)
-                        strWk = strValue
                         ' CHKPING is saved through Boolean.ToString as "True" or "False". The
                         ' upper-case comparison accepts either case.
-                        If UCase(strWk) = "TRUE" Then
+                        If UCase(strValue) = "TRUE" Then
                             bolWk = True
                         Else
                             bolWk = False
@@ -880,9 +876,7 @@ Public Class frmWakeupOnLan
         '   ファイル名の指定
         '----------------
         strPath = basFile.pGetAppPath()
-        strFile = strPath
-
-        strFile = basFile.pAdd_PathFile(strFile, "IpMacList.txt")
+        strFile = basFile.pAdd_PathFile(strPath, "IpMacList.txt")
 
         If bolGetSave = basComm.eGetSave.eGet Then
             '--------------------------------------
@@ -1206,7 +1200,7 @@ Public Class frmWakeupOnLan
         If bolCheckPing = True Then
             For intW = 0 To objGrid.RowCount - 1
                 ' Clears the old ○/× marks so that only this run's results show.
-                objGrid.Item(3, intW).Value = ""
+                objGrid.Item(mCOL_PING_STATUS, intW).Value = ""
             Next
         End If
 
@@ -1223,7 +1217,7 @@ Public Class frmWakeupOnLan
                 mintAutoRunCount += 1
                 objGrid.Item(mCOL_COMPUTER_NAME, intR).Selected = True
                 Call basWakeupOnLan.pWakeUp(objGrid.Item(mCOL_MACADDRESS, intR).Value, "255.255.255.255", 9, 128)
-                lblMessageStatus.Text = basComm.pIn2String(objGrid.Item(0, intR).Value, False, "", False)
+                lblMessageStatus.Text = basComm.pIn2String(objGrid.Item(mCOL_COMPUTER_NAME, intR).Value, False, "", False)
                 Call Application.DoEvents()
                 Call System.Threading.Thread.Sleep(500)
             Next
@@ -1410,7 +1404,6 @@ Public Class frmWakeupOnLan
         Dim strValue As String
 
         Dim strFile() As String
-        Dim strWk As String = ""
         Dim strMsg As String = ""
         Dim intCount As Integer = 0
 
@@ -1470,8 +1463,7 @@ Public Class frmWakeupOnLan
 
                         '---- Value
                         strValue = Mid(strBuffer, intStart + 1)
-                        strWk = strValue
-                        If UCase(strWk) = "TRUE" Then
+                        If UCase(strValue) = "TRUE" Then
                             bolDeviceOK = True
                         Else
                             bolDeviceOK = False
@@ -1510,9 +1502,9 @@ Public Class frmWakeupOnLan
                         ' in a message box instead of being marked in column 3.
                         If mbolStartOne = False Then
                             If bolStatusOK = False Then
-                                objGrid.Item(3, intRow).Value = "×"
+                                objGrid.Item(mCOL_PING_STATUS, intRow).Value = "×"
                             Else
-                                objGrid.Item(3, intRow).Value = "○"
+                                objGrid.Item(mCOL_PING_STATUS, intRow).Value = "○"
                             End If
                         Else
                             If bolStatusOK = False Then
@@ -1536,7 +1528,7 @@ Public Class frmWakeupOnLan
                 '---- 表示位置の変更
                 If bolStatusOK = False Then
                     Me.objGrid.FirstDisplayedScrollingRowIndex = 0
-                    Me.objGrid.CurrentCell = Me.objGrid(2, 0)
+                    Me.objGrid.CurrentCell = Me.objGrid(mCOL_MACADDRESS, 0)
                 End If
 
 
