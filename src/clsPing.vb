@@ -1,6 +1,6 @@
 Imports System.Net.NetworkInformation
 Public Class clsPing
-    Public Shared pIntTheradCount As Integer = 0
+    Public Shared pIntThreadCount As Integer = 0
     Public pIntAllCount As Integer = 0
 
     Public pComputerName As String = ""
@@ -15,7 +15,7 @@ Public Class clsPing
     End Enum
     Public Sub pPing()
         Dim sTm1 As DateTime = Now()
-        Dim strFileName As String = pIpAddress & ".txt"
+        Dim strFileName As String = ""
         Dim intRetryCount As Integer = 0
         Dim strComputerName As String = ""
         Dim strIp As String = ""
@@ -26,7 +26,7 @@ Public Class clsPing
 
         Dim strFolderTemp As String = pAdd_PathFileNet(pGetPath2Temp(), pFOLDER_TEMP)
 
-        pIntTheradCount += 1
+        pIntThreadCount += 1
         pIntAllCount += 1
 
         strComputerName = pComputerName
@@ -62,9 +62,9 @@ Public Class clsPing
             ' result with the same name.
             Dim sw As New System.IO.StreamWriter(strFileName, False, System.Text.Encoding.GetEncoding("Shift-JIS"))
 
-            sw.WriteLine(pKEY_IPADDRESS & strIp.ToString())
+            sw.WriteLine(pKEY_IPADDRESS & strIp)
             sw.WriteLine(pKEY_STATUS & blnRtn.ToString())
-            sw.WriteLine(pKEY_ERR_MESSAGE & strMsg.ToString())
+            sw.WriteLine(pKEY_ERR_MESSAGE & strMsg)
             sw.WriteLine(pKEY_DATE_START & Format(sTm1, "yyyy/MM/dd HH:mm:ss"))
             sw.WriteLine(pKEY_DATE_END & Format(Now(), "yyyy/MM/dd HH:mm:ss"))
             sw.WriteLine(pKEY_ROW_NO & intRow.ToString())
@@ -73,7 +73,7 @@ Public Class clsPing
 
         End Try
 
-        pIntTheradCount -= 1
+        pIntThreadCount -= 1
 
     End Sub
     Private Function SendPing(ByVal strIp4 As String, ByRef rMsg As String) As Boolean

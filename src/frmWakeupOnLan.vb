@@ -1315,7 +1315,7 @@ Public Class frmWakeupOnLan
                     ' Holds back new threads while more than intThreadMax (50) are counted. It
                     ' polls every 20 ms and refreshes the status text every 10 polls, about every
                     ' 200 ms.
-                    While clsPing.pIntTheradCount > intThreadMax
+                    While clsPing.pIntThreadCount > intThreadMax
                         intSleepCount = intSleepCount + 1
                         Call System.Threading.Thread.Sleep(20)
 
@@ -1353,7 +1353,7 @@ Public Class frmWakeupOnLan
                     lblMessageStatus.Text = ""
                     objProgressBar.Value = 0
                     Call Application.DoEvents()
-                    Do While clsPing.pIntTheradCount <> 0
+                    Do While clsPing.pIntThreadCount <> 0
                         System.Threading.Thread.Sleep(100)
                         intTC += 1
 
@@ -1363,7 +1363,7 @@ Public Class frmWakeupOnLan
                             ' label shows (300 - 100) / 10 = 20 seconds left. The label refreshes
                             ' every 10 passes, about once a second.
                             intSec = (intTCS - intTC) / 10
-                            lblMessage.Text = strMsgW & " 実行中" & "( " & clsPing.pIntTheradCount.ToString & " ) - " & "あと " & intSec.ToString & " 秒待機"
+                            lblMessage.Text = strMsgW & " 実行中" & "( " & clsPing.pIntThreadCount.ToString & " ) - " & "あと " & intSec.ToString & " 秒待機"
                             Call Application.DoEvents()
                         End If
 
