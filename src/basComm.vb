@@ -292,8 +292,8 @@ Module basComm
 
         Dim bolRet As Boolean
         Dim stTarget As String = pIn2String(varIn)
-        Dim stKeywordSLASI As String = "/"
-        Dim stIn = Replace(stTarget, stKeywordSLASI, "")
+        Dim stKeywordSlash As String = "/"
+        Dim stIn = Replace(stTarget, stKeywordSlash, "")
         Dim stNum = pIn2String(stIn)
 
         bolRet = False
@@ -3076,39 +3076,36 @@ Module basComm
 
 
     Public Function pURLFull2UrlPath(strURL As String) As String
-        Dim US2FKey As String = strURL
+        Dim strUrlPath As String = strURL
         Dim Ipos As Integer = -1
         Dim Jpos As Integer
         Dim wwwroot As String
-        Dim UpperKey As String
 
 
         ' wwwroot is the text before the first "/" after "//". The URL needs a slash after the
         ' host; without one Mid gets a negative length and throws.
         wwwroot = Mid(strURL, 1, InStr(InStr(strURL, "//") + 2, strURL, "/") - 1)
 
-        UpperKey = strURL
-
         Jpos = Len(wwwroot) + 1
         Do
-            Jpos = InStr(Jpos, UpperKey, "/")
+            Jpos = InStr(Jpos, strURL, "/")
             If Jpos = 0 Then Exit Do
             Ipos = Jpos
             Jpos = Jpos + 1
-            If Jpos > Len(UpperKey) Then Exit Do
+            If Jpos > Len(strURL) Then Exit Do
         Loop
 
         If Ipos <> -1 Then
-            US2FKey = Mid(UpperKey, 1, Ipos - 1)
-            If Right(US2FKey, Len(US2FKey)) = "/" Then '末尾にスラッシング追加
+            strUrlPath = Mid(strURL, 1, Ipos - 1)
+            If Right(strUrlPath, Len(strUrlPath)) = "/" Then '末尾にスラッシング追加
             Else
-                US2FKey = US2FKey & "/"
+                strUrlPath = strUrlPath & "/"
             End If
         End If
 
         ' The result is the URL cut at its last slash with "/" added. A path of /a/b/c.html gives
         ' the scheme and host followed by /a/b/.
-        pURLFull2UrlPath = US2FKey
+        pURLFull2UrlPath = strUrlPath
 
 
     End Function
@@ -3301,7 +3298,7 @@ Module basComm
         Try
             'tsTimerのプロパティから、時間・分・秒・ミリ秒取り出して文字列作成↓
             stRet = String.Format("{0:00}:{1:00}:{2:00}.{3:00}",
-                                   tsTimer.Hours, tsTimer.Minutes, tsTimer.Seconds, CType(tsTimer.Milliseconds / 10, Double))
+                                   tsTimer.Hours, tsTimer.Minutes, tsTimer.Seconds, tsTimer.Milliseconds / 10)
         Catch ex As Exception
             stRet = ""
         End Try
@@ -3578,12 +3575,12 @@ Module basComm
 
     ''' <summary>エラーログの出力　フォルダ　必要であれば作成</summary>
     Public Function pLogPutToFile(ByRef strLogs As List(Of String) _
-                  , Optional strFileHader As String = "" _
-                  , Optional bolErrFoloder As Boolean = False) As String
+                  , Optional strFileHeader As String = "" _
+                  , Optional bolErrFolder As Boolean = False) As String
 
 
         Dim strFile As String = ""
-        Dim strFoloder As String = pGetFolderAppPathLog()
+        Dim strFolder As String = pGetFolderAppPathLog()
         ' Names are stamped to the second and the file is opened for overwrite. Two calls in the
         ' same second with the same header therefore share one file, and the later call's content
         ' wins.
@@ -3591,24 +3588,24 @@ Module basComm
         Dim intCnt As Integer = 0
         Dim sw As IO.StreamWriter = Nothing
 
-        If bolErrFoloder Then
-            strFoloder = pGetFolderAppPathLogErr()
+        If bolErrFolder Then
+            strFolder = pGetFolderAppPathLogErr()
         End If
 
-        pCreateFolder(strFoloder)
+        pCreateFolder(strFolder)
 
 
         ' A header with no underscore gets one added, so "run" gives log_run_ followed by the
         ' stamp. A header like "run_" is used as it is.
-        If strFileHader.Length <> 0 Then
-            If strFileHader.IndexOf("_") = -1 Then
-                strFileName = "log_" & strFileHader & "_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
+        If strFileHeader.Length <> 0 Then
+            If strFileHeader.IndexOf("_") = -1 Then
+                strFileName = "log_" & strFileHeader & "_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
             Else
-                strFileName = "log_" & strFileHader & Now.ToString("yyyyMMddHHmmss") & ".txt"
+                strFileName = "log_" & strFileHeader & Now.ToString("yyyyMMddHHmmss") & ".txt"
             End If
         End If
 
-        strFile = pAdd_PathFileNet(strFoloder, strFileName)
+        strFile = pAdd_PathFileNet(strFolder, strFileName)
 
         Try
             sw = New IO.StreamWriter(strFile, False, System.Text.Encoding.GetEncoding("Shift-JIS"))

@@ -12,7 +12,7 @@ Module basCommForm
 	''' </summary>
 	Const mKEY_KUGI As String = ":"
 	Dim mlngHandleToHookProc As Long
-	Private ConstmAssembly As [Assembly]
+	Private mAssembly As [Assembly]
 	Private mlngX As Long = 0
 	Private mlngY As Long = 0
 
@@ -650,24 +650,24 @@ NextProcess:
 		End Try
 	End Sub
 
-	Public Function pLogListBoxPutToFile(objLst As ListBox, Optional strFileHader As String = "", Optional bolErrFoloder As Boolean = False) As String
+	Public Function pLogListBoxPutToFile(objLst As ListBox, Optional strFileHeader As String = "", Optional bolErrFolder As Boolean = False) As String
 		Dim strPathFile As String = ""
 		Dim strPath As String = pGetFolderAppPathLog()
 		Dim strFile As String = "log_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
 		Dim lngCou As Integer = 0
 		Dim stW As System.IO.StreamWriter = Nothing
 
-		If bolErrFoloder Then
+		If bolErrFolder Then
 			strPath = pGetFolderAppPathLogErr()
 		End If
 		pCreateFolder(strPath)
-		If strFileHader.Length <> 0 Then
+		If strFileHeader.Length <> 0 Then
 			' A header without "_" gets one added. A header that already contains "_" is expected
 			' to end with it. Both "scan" and "scan_" give log_scan_yyyyMMddHHmmss.txt.
-			If strFileHader.IndexOf("_") = -1 Then
-				strFile = "log_" & strFileHader & "_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
+			If strFileHeader.IndexOf("_") = -1 Then
+				strFile = "log_" & strFileHeader & "_" & Now.ToString("yyyyMMddHHmmss") & ".txt"
 			Else
-				strFile = "log_" & strFileHader & Now.ToString("yyyyMMddHHmmss") & ".txt"
+				strFile = "log_" & strFileHeader & Now.ToString("yyyyMMddHHmmss") & ".txt"
 			End If
 		End If
 
@@ -690,7 +690,7 @@ NextProcess:
 		pLogListBoxPutToFile = strPathFile
 	End Function
 
-	Public Sub pEnabledCommandBoutton(objF As Form, bolOn As Boolean, Optional bolTagCheck As Boolean = False, Optional bolPanelBt As Boolean = True)
+	Public Sub pEnabledCommandButton(objF As Form, bolOn As Boolean, Optional bolTagCheck As Boolean = False, Optional bolPanelBt As Boolean = True)
 		Dim vControl As System.Windows.Forms.Control
 		Dim hControl As System.Windows.Forms.Control
 		Dim fControl As System.Windows.Forms.Control
@@ -1289,7 +1289,7 @@ ForNext:
 		pDoevents()
 	End Sub
 
-	Public Sub pShowSoptBotton(objF As Form, objCmd As Button, objLbl As Label, bolVisible As Boolean)
+	Public Sub pShowStopButton(objF As Form, objCmd As Button, objLbl As Label, bolVisible As Boolean)
 		If bolVisible Then
 			objCmd.Left = objF.Width / 2 - objCmd.Width / 2
 			' The button is placed half a label height below the label, so pShowMessageLabel

@@ -151,7 +151,7 @@ Public Class frmWakeupOnLan
         End If
 
         Call basCommForm.pShowMessageLabel(Me, lblMessage, True, "自動実行中です...", 3)
-        Call basCommForm.pEnabledCommandBoutton(Me, False, False, True)
+        Call basCommForm.pEnabledCommandButton(Me, False, False, True)
         Call Application.DoEvents()
         Call basCommNet4.pSleepDoEvents(500)
 
@@ -266,7 +266,7 @@ Public Class frmWakeupOnLan
         End If
 
         Call basCommForm.pShowMessageLabel(Me, lblMessage, True, "マジックパケット送信中です...", 3)
-        Call basCommForm.pEnabledCommandBoutton(Me, False, False, True)
+        Call basCommForm.pEnabledCommandButton(Me, False, False, True)
 
         ' The loop runs from 0 to intNum, so it sends intNum + 1 packets, 500 ms apart. The
         ' default of 3 gives 4 packets in about 2 seconds. A value of 0 becomes 5, giving 6
@@ -333,7 +333,7 @@ Public Class frmWakeupOnLan
             '--------
         Else
             Call basCommForm.pShowMessageLabel(Me, lblMessage, False, "起動中です...", 3)
-            Call basCommForm.pEnabledCommandBoutton(Me, True, False, True)
+            Call basCommForm.pEnabledCommandButton(Me, True, False, True)
 
         End If
 
@@ -370,7 +370,7 @@ Public Class frmWakeupOnLan
         End If
 
         Call basCommForm.pShowMessageLabel(Me, lblMessage, True, "マジックパケット送信中です...", 3)
-        Call basCommForm.pEnabledCommandBoutton(Me, False, False, True)
+        Call basCommForm.pEnabledCommandButton(Me, False, False, True)
 
 
         Call StartWakeUpALL()
@@ -379,7 +379,7 @@ Public Class frmWakeupOnLan
         ' have been read.
         If ChkPING.Checked = False Then
             Call basCommForm.pShowMessageLabel(Me, lblMessage, False, "起動中です...", 3)
-            Call basCommForm.pEnabledCommandBoutton(Me, True, False, True)
+            Call basCommForm.pEnabledCommandButton(Me, True, False, True)
         End If
 
         mbolEvents = False
@@ -1392,7 +1392,7 @@ Public Class frmWakeupOnLan
         Call Application.DoEvents()
 
         Call basCommForm.pShowMessageLabel(Me, lblMessage, False, "起動中です...", 3)
-        Call basCommForm.pEnabledCommandBoutton(Me, True, False, True)
+        Call basCommForm.pEnabledCommandButton(Me, True, False, True)
 
     End Sub
 
