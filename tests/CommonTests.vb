@@ -1,5 +1,5 @@
 ''' <summary>
-''' The helpers of the shared modules that no job reaches, on plain input.
+''' The helpers of the shared modules that the form does not call, on plain input.
 ''' </summary>
 Public Class CommonTests
 

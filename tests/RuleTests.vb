@@ -1,5 +1,6 @@
 ''' <summary>
-''' The rules and branches that the jobs rest on, through the form as the jobs reach them.
+''' The rules and branches that the form's work rests on, reached through the form as a user
+''' reaches them.
 ''' </summary>
 Public Class RuleTests
     Implements IDisposable
@@ -60,7 +61,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub Seconds_ZeroWaitsThirty()
-        mForm = StartForm(JobTests.LIST_TWO)
+        mForm = StartForm(FormTests.LIST_TWO)
         SetFields(mForm, "pca", "127.0.0.1", "00163E000001")
         mForm.TxtNum.Text = "1"
         mForm.ChkPING.Checked = True
@@ -73,7 +74,7 @@ Public Class RuleTests
         Assert.Equal(29, mForm.objProgressBar.Value)
 
         mForm.Dispose()
-        mForm = StartForm(JobTests.LIST_TWO)
+        mForm = StartForm(FormTests.LIST_TWO)
         mForm.TxtNum.Text = "1"
         mForm.ChkPING.Checked = True
         mForm.TxtSecond.Text = "0"
@@ -100,7 +101,7 @@ Public Class RuleTests
 
     <Fact>
     Public Sub Duplicates_FirstMatchingRowDecidesAndNoKeepsTheRow()
-        mForm = StartForm(JobTests.LIST_TWO)
+        mForm = StartForm(FormTests.LIST_TWO)
         Using objDialogs As New Dialogs(DialogResult.OK, DialogResult.OK, DialogResult.No)
             SetFields(mForm, "pcc", "127.0.0.3", "00163e000002", mForm.CmdAdd)
             SetFields(mForm, "pcb", "127.0.0.1", "00163E000009", mForm.CmdAdd)
@@ -118,7 +119,7 @@ Public Class RuleTests
         Dim strStale As String = Path.Combine(strFolder, "PING_001PCB_127.0.0.2_ok.txt")
         Directory.CreateDirectory(strFolder)
         File.WriteAllText(strStale, basWakeupOnLan.pKEY_STATUS & "True" & vbCrLf & basWakeupOnLan.pKEY_ROW_NO & "1" & vbCrLf)
-        mForm = StartForm(JobTests.LIST_TWO)
+        mForm = StartForm(FormTests.LIST_TWO)
 
         mForm.objMenuPopUpPING.PerformClick()
 

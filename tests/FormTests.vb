@@ -1,8 +1,8 @@
 ''' <summary>
-''' One test a job of the form, in the order of the jobs. Each shows the real form as a plain
-''' start does; its files lie beside the test's copy of the exe and in the per-user settings folder.
+''' One test for each thing the form does. Each shows the real form as a plain start does; its
+''' files lie beside the test's copy of the exe and in the per-user settings folder.
 ''' </summary>
-Public Class JobTests
+Public Class FormTests
     Implements IDisposable
 
     Private mForm As frmWakeupOnLan
