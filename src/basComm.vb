@@ -659,7 +659,7 @@ Module basComm
 
 
     ''' <summary>タブを削除する</summary>
-    Public Function pIn2StringTab2Spacep(varIn As Object, Optional bolWide As Boolean = 0, Optional strFormat As String = "") As String
+    Public Function pIn2StringTab2Space(varIn As Object, Optional bolWide As Boolean = 0, Optional strFormat As String = "") As String
         Dim strRet As String = pIn2String(varIn, bolWide, strFormat)
 
         If InStr(strRet, vbTab) > 0 Then
@@ -1665,7 +1665,7 @@ Module basComm
     End Function
 
     ''' <summary>分が正しいか判定</summary>
-    Public Function pChkMinuite(strMinute As String _
+    Public Function pChkMinute(strMinute As String _
         , Optional bolLength0 As Boolean = False) As eRetCode
         Dim status As eRetCode
 
@@ -1835,7 +1835,7 @@ Module basComm
 
 #Region "システム稼働時間"
 
-    Public Function pGetSyetemUpTime() As String
+    Public Function pGetSystemUpTime() As String
         Dim strRet As String = ""
 
         Try
@@ -1858,7 +1858,7 @@ Module basComm
 
     End Function
 
-    Public Function pGetSyetemUpMinutes() As Integer
+    Public Function pGetSystemUpMinutes() As Integer
 
         Dim intRet As Integer = 0
 
@@ -2100,7 +2100,7 @@ Module basComm
 #Region "先行起動チェック 起動していたらアプリは終了"
 
 
-    Public Function pAppPrevius() As eRetCode
+    Public Function pAppPrevious() As eRetCode
         Dim myAppName As String = System.Diagnostics.Process.GetCurrentProcess().ProcessName
 
         ' The count includes this process, so ok means at least one other process with the same
@@ -2115,7 +2115,7 @@ Module basComm
     End Function
 
     ''' <summary>タイトルを見て先行起動チェック　起動していたらアプリは終了</summary>
-    Public Function pAppPreviusTitle(strAppTitle As String) As eRetCode
+    Public Function pAppPreviousTitle(strAppTitle As String) As eRetCode
         Dim myProc As System.Diagnostics.Process
         Dim status As eRetCode = eRetCode.failed
 
@@ -3113,7 +3113,7 @@ Module basComm
 
 #Region " Base64"
     ''' <summary>文字列をbase64登録</summary>
-    Public Function pBase64Encord(strIn As String _
+    Public Function pBase64Encode(strIn As String _
                                     , Optional strEnc As String = "UTF-8") As String
         Dim strRet As String
         'Base64で文字列をエンコードする
@@ -3133,7 +3133,7 @@ Module basComm
     End Function
 
     ''' <summary>base64から文字列に変換</summary>
-    Public Function pBase64Decord(strIn As String _
+    Public Function pBase64Decode(strIn As String _
                                     , Optional strEnc As String = "UTF-8") As String
         Dim strRet As String
         '文字列をバイト型配列に変換
@@ -3156,7 +3156,7 @@ Module basComm
 
 #Region "文字内の改行をスペースに置き換え"
 
-    Public Function pReplaseCRLFtoSpace(strIn As String) As String
+    Public Function pReplaceCRLFtoSpace(strIn As String) As String
 
         Dim stRet As String = strIn
 

@@ -618,7 +618,7 @@ NextProcess:
 
 		End Try
 	End Sub
-	Public Sub pPanelControlOnTexBoxTabStop(objF As Form, objPanelName As String, bolTabStop As Boolean, Optional bolAll As Boolean = False)
+	Public Sub pPanelControlOnTextBoxTabStop(objF As Form, objPanelName As String, bolTabStop As Boolean, Optional bolAll As Boolean = False)
 		Dim vControl As Control
 		Dim hControl As Control
 		objPanelName = objPanelName.ToUpper
@@ -1259,7 +1259,7 @@ ForNext:
 		End Try
 	End Sub
 
-	Public Sub pSetFontName2CombBox(objCmb As ComboBox)
+	Public Sub pSetFontName2ComboBox(objCmb As ComboBox)
 		Dim cFont As New System.Drawing.Text.InstalledFontCollection
 		Dim fonts() As FontFamily = cFont.Families
 		Dim iFont As FontFamily
