@@ -2897,8 +2897,8 @@ Module basComm
 
         ' The scan runs over the bytes of the text in Shift-JIS, the encoding of this program's
         ' files.
-        Dim u16 As Byte() = System.Text.Encoding.GetEncoding("Shift-JIS").GetBytes(strCheck)
-        Dim length As Integer = u16.Length
+        Dim bytText As Byte() = System.Text.Encoding.GetEncoding("Shift-JIS").GetBytes(strCheck)
+        Dim length As Integer = bytText.Length
         Dim b1 As Byte
         Dim b2 As Byte
         Dim b3 As Byte
@@ -2909,13 +2909,13 @@ Module basComm
 
 
         For i = 0 To length - 1
-            b1 = u16(i)
+            b1 = bytText(i)
 
             If b1 <= &H6 OrElse b1 = &H7F OrElse b1 = &HFF Then
                 _containsStrangeBinary = True
 
                 ' A zero byte followed by a byte up to &H7F returns Unicode at once.
-                If b1 = 0 AndAlso i < length - 1 AndAlso u16(i + 1) <= &H7F Then
+                If b1 = 0 AndAlso i < length - 1 AndAlso bytText(i + 1) <= &H7F Then
                     Return Text.Encoding.Unicode
                 End If
             End If
@@ -2931,7 +2931,7 @@ Module basComm
         Dim isAscii As Boolean = True
 
         For i = 0 To length - 1
-            b1 = u16(i)
+            b1 = bytText(i)
 
             If b1 = &H1B OrElse b1 >= &H80 Then
                 isAscii = False
@@ -2945,9 +2945,9 @@ Module basComm
         End If
 
         For i = 0 To length - 3
-            b1 = u16(i)
-            b2 = u16(i + 1)
-            b3 = u16(i + 2)
+            b1 = bytText(i)
+            b2 = bytText(i + 1)
+            b3 = bytText(i + 2)
 
             ' An ESC byte followed by one of the listed designator bytes selects code page 50220
             ' (ISO-2022-JP) before any scoring is done.
@@ -2969,13 +2969,13 @@ Module basComm
                 End If
 
                 If i < length - 3 Then
-                    b4 = u16(i + 3)
+                    b4 = bytText(i + 3)
 
                     If b2 = &H24 AndAlso b3 = &H28 AndAlso b4 = &H44 Then
                         Return Text.Encoding.GetEncoding(50220)
                     End If
 
-                    If i < length - 5 AndAlso b2 = &H26 AndAlso b3 = &H40 AndAlso b4 = &H1B AndAlso u16(i + 4) = &H24 AndAlso u16(i + 5) = &H42 Then
+                    If i < length - 5 AndAlso b2 = &H26 AndAlso b3 = &H40 AndAlso b4 = &H1B AndAlso bytText(i + 4) = &H24 AndAlso bytText(i + 5) = &H42 Then
                         Return Text.Encoding.GetEncoding(50220)
                     End If
                 End If
@@ -2988,8 +2988,8 @@ Module basComm
         Dim SCORE_UTF8 As Integer = 0
 
         For i = 0 To length - 2
-            b1 = u16(i)
-            b2 = u16(i + 1)
+            b1 = bytText(i)
+            b2 = bytText(i + 1)
 
             If (&H81 <= b1 AndAlso b1 <= &H9F OrElse &HE0 <= b1 AndAlso b1 <= &HFC) AndAlso (&H40 <= b2 AndAlso b2 <= &H7E OrElse &H80 <= b2 AndAlso b2 <= &HFC) Then
 
@@ -3004,8 +3004,8 @@ Module basComm
 
 
         For i = 0 To length - 2
-            b1 = u16(i)
-            b2 = u16(i + 1)
+            b1 = bytText(i)
+            b2 = bytText(i + 1)
 
             If ((&HA1 <= b1 AndAlso b1 <= &HFE) AndAlso (&HA1 <= b2 AndAlso b2 <= &HFE)) OrElse (b1 = &H8E AndAlso &HA1 <= b2 AndAlso b2 <= &HDF) Then
                 ' EUCで2バイト文字範囲かつEUCで2バイト文字(0x00A1-0x00FE)
@@ -3015,7 +3015,7 @@ Module basComm
                 i += 1
 
             ElseIf i < length - 2 Then
-                b3 = u16(i + 2)
+                b3 = bytText(i + 2)
 
                 If b1 = &H8F AndAlso (&HA1 <= b2 AndAlso b2 <= &HFE) AndAlso (&HA1 <= b3 AndAlso b3 <= &HFE) Then
 
@@ -3029,8 +3029,8 @@ Module basComm
 
         ' UTF-8 以降に必ずASCIIコードや'る制御コードが無ければカウントしない方が正確かもしれない。
         For i = 0 To length - 2
-            b1 = u16(i)
-            b2 = u16(i + 1)
+            b1 = bytText(i)
+            b2 = bytText(i + 1)
 
             If (&HC0 <= b1 AndAlso b1 <= &HDF) AndAlso (&H80 <= b2 AndAlso b2 <= &HBF) Then
 
@@ -3040,7 +3040,7 @@ Module basComm
                 i += 1
 
             ElseIf i < length - 2 Then
-                b3 = u16(i + 2)
+                b3 = bytText(i + 2)
 
                 If (&HE0 <= b1 AndAlso b1 <= &HEF) AndAlso (&H80 <= b2 AndAlso b2 <= &HBF) AndAlso (&H80 <= b3 AndAlso b3 <= &HBF) Then
 
